@@ -108,7 +108,7 @@ Public Class Watch
                 ' This skips the 23-character cell tag plus 6 further characters.
                 WSentence = Mid(WSentence, WStart + 23 + 6)
                 WStart = InStr(WSentence, " </NOBR>")
-                WatchList(4) = Mid(WSentence, 1, WStart)
+                WatchList(4) = Mid(WSentence, 1, WStart - 1)
                 If WatchList(4) Like "*red><B>*" Then
                     WStart = InStr(WatchList(4), "<B>")
                     [WEnd] = InStr(WatchList(4), "分")
