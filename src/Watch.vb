@@ -164,10 +164,10 @@ Public Class Watch
                 '最高額入札者の取得
                 WStart = InStr(WSentence, "<TD noWrap align=middle>")
                 If WStart = 0 Then Exit While
-                WSentence = Mid(WSentence, WStart + 34)
+                WSentence = Mid(WSentence, WStart + 24)
                 WStart = InStr(WSentence, "</TD>")
                 WatchList(3) = Mid(WSentence, 1, WStart - 1)
-                If WatchList(3) <> "-" Then
+                If WatchList(3) <> "-" And WatchList(3).ToString.IndexOf("</A>") <> -1 Then
                     WStart = InStr(WatchList(3), """>")
                     [WEnd] = InStr(WatchList(3), "</A>")
                     WatchList(3) = Mid(WSentence, WStart + 2, [WEnd] - WStart - 2)
@@ -183,7 +183,7 @@ Public Class Watch
                     WStart = InStr(WatchList(4), "<B>")
                     [WEnd] = InStr(WatchList(4), "分")
                     WatchList(4) = Mid(WSentence, WStart + 3, [WEnd] - WStart - 2)
-                ElseIf WatchList(4) Like "*</FONT>" Then
+                ElseIf WatchList(4) Like "*</FONT>*" Then
                     WStart = InStr(WatchList(4), "red>")
                     [WEnd] = InStr(WatchList(4), "</FONT>")
                     WatchList(4) = Mid(WSentence, WStart + 4, [WEnd] - WStart - 4)

@@ -68,11 +68,11 @@ Public Class WatchTests
     Public Sub SwitchReplacesTheRows()
         Open({Auction("watchlist", "a1", "古いカメラ", "taro", TimeSpan.FromDays(3.5)),
               Auction("bidding", "b1", "腕時計", "suzuki", TimeSpan.FromDays(2.5)),
-              Auction("bidding", "b2", "万年筆", "hanako", TimeSpan.FromMinutes(30.5))})
+              Auction("bidding", "b2", "万年筆", "(hanako)", TimeSpan.FromMinutes(30.5))})
         Window.Button4.PerformClick()
         Pump()
         Assert.Equal("入札中のオークション", Window.Text)
-        Assert.Equal({"b1|腕時計|12,000 円|suzuki|2日", "b2|万年筆|12,000 円|hanako|30分"}, Rows())
+        Assert.Equal({"b1|腕時計|12,000 円|suzuki|2日", "b2|万年筆|12,000 円|(hanako)|30分"}, Rows())
         Window.Button3.PerformClick()
         Pump()
         Assert.Equal("ウォッチリスト", Window.Text)

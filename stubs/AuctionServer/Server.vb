@@ -3,7 +3,8 @@
 ' rendered on each request from DATAFILE in the shape that Internet Explorer's innerHTML gives.
 ' The program reaches it as its HTTP proxy.  Usage: AuctionServer PORT [DATAFILE]
 ' DATAFILE: one auction a line, tab-separated: list (watchlist or bidding), auction ID, title,
-' price in yen, number of bids, top bidder (empty when none), end time (yyyy-MM-ddTHH:mm:ss, local).
+' price in yen, number of bids, top bidder (empty when none; in parentheses it is shown as plain
+' text, without a link), end time (yyyy-MM-ddTHH:mm:ss, local).
 ' Without DATAFILE nobody is signed in.
 Public Class Server
 
@@ -79,7 +80,7 @@ Public Class Server
 
     ' One auction's row. Only the title links to http://page; the other links are on this site.
     Private Shared Function Row(ByVal List As String, ByVal Field() As String, ByVal Left As TimeSpan) As String
-        Dim Bidder = If(Field(5) = "", "-", "<A href=""/jp/show/user?userID=" & Field(5) & """>" & Field(5) & "</A>")
+        Dim Bidder = If(Field(5) = "", "-", If(Field(5).StartsWith("("), Field(5), "<A href=""/jp/show/user?userID=" & Field(5) & """>" & Field(5) & "</A>"))
         Dim Time As String
         If Left.TotalDays >= 1 Then
             Time = Int(Left.TotalDays) & "日"
