@@ -23,7 +23,6 @@ Public Class Watch
         Dim WatchList(5) As Object   '取込み配列
         Dim WStart As Integer   '文字列位置(開始)
         Dim [WEnd] As Integer     '文字列位置(終了)
-        Dim WChange As Integer  '文字列位置変更前保持
         Dim Wbody As Object     'HTML全体保持
         Dim WSentence As Object '解析中文章格納
         ' Finish is never set to False. The loops end only through Exit While when a search finds
