@@ -25,12 +25,12 @@ Public Class Watch
         Dim [WEnd] As Integer     '文字列位置(終了)
         Dim Wbody As Object     'HTML全体保持
         Dim WSentence As Object '解析中文章格納
-        ' Finish is never set to False. The loops end only through Exit While when a search finds
+        ' Importing is never set to False. The loops end only through Exit While when a search finds
         ' nothing.
-        Dim Finish As Boolean   '取込み継続フラグ
+        Dim Importing As Boolean   '取込み継続フラグ
 
         '最初のバイドの位置を探す
-        Finish = True
+        Importing = True
         Wbody = AxWebBrowser1.Document.body.innerHTML
         WStart = InStr(Wbody, "最高額入札者</A></B></SMALL></TD>")
         ' Without the header, the page text decides the message. The login, setup and unknown
@@ -62,7 +62,7 @@ Public Class Watch
         WSentence = Mid(Wbody, WStart)
         ' ListType must match the page last navigated. It is set before each Navigate2.
         If ListType = "Watch" Then
-            While Finish = True
+            While Importing = True
                 'オークションIDを取得
                 WStart = InStr(WSentence, "http://page")
                 If WStart = 0 Then Exit While
@@ -134,7 +134,7 @@ Public Class Watch
                 ListView1.Items.Add(Nothing, 0).SubItems.AddRange(New String() {WatchList(0), WatchList(1), WatchList(2), WatchList(3), WatchList(4)})
             End While
         ElseIf ListType = "Bidding" Then
-            While Finish = True
+            While Importing = True
                 'オークションIDを取得
                 WStart = InStr(WSentence, "http://page")
                 If WStart = 0 Then Exit While
